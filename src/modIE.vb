@@ -184,32 +184,31 @@ Module modIE
     End Function
 
     ''' <summary>
-    ''' These fixed offsets place the pointer fields 4 bytes apart, which matches the layout
-    ''' only when IntPtr is 4 bytes.
+    ''' Sequential layout places each field as the native structure does, so the pointer fields
+    ''' take IntPtr's size and alignment on 32-bit and 64-bit alike.
     ''' </summary>
-    <StructLayout(LayoutKind.Explicit, Size:=80)> _
+    <StructLayout(LayoutKind.Sequential)> _
     Public Structure INTERNET_CACHE_ENTRY_INFOA
-        <FieldOffset(0)> Public dwStructSize As UInt32
-        <FieldOffset(4)> Public lpszSourceUrlName As IntPtr
-        <FieldOffset(8)> Public lpszLocalFileName As IntPtr
-        <FieldOffset(12)> Public CacheEntryType As UInt32
-        <FieldOffset(16)> Public dwUseCount As UInt32
-        <FieldOffset(20)> Public dwHitRate As UInt32
-        <FieldOffset(24)> Public dwSizeLow As UInt32
-        <FieldOffset(28)> Public dwSizeHigh As UInt32
-        <FieldOffset(32)> Public LastModifiedTime As FILETIME
-        <FieldOffset(40)> Public ExpireTime As FILETIME
-        <FieldOffset(48)> Public LastAccessTime As FILETIME
-        <FieldOffset(56)> Public LastSyncTime As FILETIME
-        <FieldOffset(64)> Public lpHeaderInfo As IntPtr
-        <FieldOffset(68)> Public dwHeaderInfoSize As UInt32
-        <FieldOffset(72)> Public lpszFileExtension As IntPtr
+        Public dwStructSize As UInt32
+        Public lpszSourceUrlName As IntPtr
+        Public lpszLocalFileName As IntPtr
+        Public CacheEntryType As UInt32
+        Public dwUseCount As UInt32
+        Public dwHitRate As UInt32
+        Public dwSizeLow As UInt32
+        Public dwSizeHigh As UInt32
+        Public LastModifiedTime As FILETIME
+        Public ExpireTime As FILETIME
+        Public LastAccessTime As FILETIME
+        Public LastSyncTime As FILETIME
+        Public lpHeaderInfo As IntPtr
+        Public dwHeaderInfoSize As UInt32
+        Public lpszFileExtension As IntPtr
         ''' <summary>
-        ''' dwReserved and dwExemptDelta share offset 76, like the union in the native
-        ''' structure.
+        ''' The native structure ends in a union of dwReserved and dwExemptDelta; this one field
+        ''' stands for both.
         ''' </summary>
-        <FieldOffset(76)> Public dwReserved As UInt32
-        <FieldOffset(76)> Public dwExemptDelta As UInt32
+        Public dwReserved As UInt32
     End Structure
 
     Public Structure _FILETIME

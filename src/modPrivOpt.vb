@@ -229,7 +229,7 @@ Module modPrivOpt
 
         frmMain.tvwPriv.Nodes.Add("ie", "Internet Explorer")
         ' GenPrivChangeList reads these options by position: Nodes(1) children are History,
-        ' Cookies, Temporary Internet Files in that order, and Nodes(2) children are the four
+        ' Cookies, Temporary Internet Files in that order, and Nodes(2) children are the five
         ' Windows items below. Adding or reordering nodes shifts what each checkbox controls.
         frmMain.tvwPriv.Nodes(1).Nodes.Add("ieHist", "History")
         frmMain.tvwPriv.Nodes(1).Nodes.Add("ieCookies", "Cookies")
@@ -244,11 +244,13 @@ Module modPrivOpt
         frmMain.tvwPriv.Nodes(2).Nodes.Add("windowsCdlg", "Common File Open Windows")
         frmMain.tvwPriv.Nodes(2).Nodes.Add("windowsRun", "Start Menu 'Run' Box")
         frmMain.tvwPriv.Nodes(2).Nodes.Add("windowsRecentDocs", "Start Menu Recent Documents")
+        frmMain.tvwPriv.Nodes(2).Nodes.Add("windowsLog", "Log Files")
         frmMain.tvwPriv.Nodes(2).Checked = True
         frmMain.tvwPriv.Nodes(2).Nodes(0).Checked = True
         frmMain.tvwPriv.Nodes(2).Nodes(1).Checked = True
         frmMain.tvwPriv.Nodes(2).Nodes(2).Checked = True
         frmMain.tvwPriv.Nodes(2).Nodes(3).Checked = True
+        frmMain.tvwPriv.Nodes(2).Nodes(4).Checked = True
 
         frmMain.tvwPriv.ExpandAll()
     End Sub
@@ -321,6 +323,7 @@ Module modPrivOpt
         End If
 
         If frmMain.tvwPriv.Nodes(2).Nodes(0).Checked = True Then GenList_temp() 'temp files
+        If frmMain.tvwPriv.Nodes(2).Nodes(4).Checked = True Then GenList_log() 'log files
 
         If frmMain.tvwPriv.Nodes(2).Nodes(1).Checked = True AndAlso _
         fDoesKeyExist("HKEY_CURRENT_USER\Software\Microsoft\Windows\CurrentVersion\Explorer\ComDlg32\LastVisitedMRU") _
