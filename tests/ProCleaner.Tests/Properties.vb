@@ -1,0 +1,2 @@
+' The tests share the registry, the Startup folder and one main window: they run one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
