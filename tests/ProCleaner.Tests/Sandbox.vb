@@ -76,12 +76,12 @@ Public MustInherit Class Sandbox
         Dim t As New Timer With {.Interval = 50}
         AddHandler t.Tick, Sub()
                                For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
-                                   Dim btn As Button = Controls(f).OfType(Of Button).FirstOrDefault(Function(b) b.Text.Replace("&", "") = sButton)
+                                   Dim btn As Button = f.Controls.OfType(Of Button).FirstOrDefault(Function(b) b.Text.Replace("&", "") = sButton)
                                    If btn Is Nothing OrElse f Is ProCleaner.My.MyProject.Forms.frmMain Then Continue For
                                    t.Dispose()
                                    Dim msg As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
                                    If msg IsNot Nothing Then Seen.Add(CStr(msg.GetValue(f)))
-                                   If sTyped IsNot Nothing Then Controls(f).OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = sTyped
+                                   If sTyped IsNot Nothing Then f.Controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = sTyped
                                    btn.PerformClick()
                                    Exit For
                                Next
@@ -91,10 +91,6 @@ Public MustInherit Class Sandbox
 
     Protected ReadOnly Seen As New List(Of String)
 
-    Private Shared Function Controls(ByVal c As Control) As IEnumerable(Of Control)
-        Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(Controls(x)))
-    End Function
-
     Public Sub Dispose() Implements IDisposable.Dispose
         ProCleaner.My.MyProject.Forms.frmMain = Nothing
         Do While undo.Count > 0
@@ -103,3 +99,16 @@ Public MustInherit Class Sandbox
         Directory.Delete(Root, True)
     End Sub
 End Class
+
+Friend Module Grids
+    ''' <summary>The values of one column, row by row.</summary>
+    Function Column(ByVal grid As DataGridView, ByVal iColumn As Integer) As String()
+        Return grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(iColumn).Value)).ToArray()
+    End Function
+
+    ''' <summary>Raises the grid's CellClick for a row, as a click on it does.</summary>
+    Sub Click(ByVal grid As DataGridView, ByVal iRow As Integer)
+        grid.CurrentCell = grid.Rows(iRow).Cells(0)
+        GetType(DataGridView).GetMethod("OnCellClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {New DataGridViewCellEventArgs(0, iRow)})
+    End Sub
+End Module
