@@ -18,12 +18,17 @@ Public Class frmMain
 
     ' The list is loaded once its page is shown, since LoadStartups ends in StartupNav, which
     ' reads the current row of the grid.
-    Private Sub tabMain_Selected(ByVal sender As Object, ByVal e As TabControlEventArgs) Handles tabMain.Selected
-        If e.TabPage Is tpStartup Then LoadStartups()
+    Private Sub tabMain_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles tabMain.SelectedIndexChanged
+        If tabMain.SelectedTab Is tpStartup Then LoadStartups()
     End Sub
 
     Private Sub gridStartupManager_CellClick(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles gridStartupManager.CellClick
         StartupNav()
+    End Sub
+
+    ' Mono's image cells paint images only, so the entry's icon is handed to it as one.
+    Private Sub gridStartupManager_CellFormatting(ByVal sender As Object, ByVal e As DataGridViewCellFormattingEventArgs) Handles gridStartupManager.CellFormatting
+        If TypeOf e.Value Is Drawing.Icon Then e.Value = CType(e.Value, Drawing.Icon).ToBitmap()
     End Sub
 
     Private Sub btnEnable_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnEnable.Click
