@@ -365,7 +365,7 @@ Module modStartupManager
                 startupFileInfo = System.Diagnostics.FileVersionInfo.GetVersionInfo(sStartupFile)
                 sRtf = My.Resources.rtfStarup.ToString
                 sRtf = sRtf.Replace("STARTUPTYPE", frmMain.gridStartupManager.CurrentRow.Cells(2).Value)
-                sRtf = sRtf.Replace("STARTUPLOCATION", sLocation)
+                sRtf = sRtf.Replace("STARTUPLOCATION", sLocation.Replace("\", "\\"))
                 sRtf = sRtf.Replace("STARTUPDISPLAYNAME", sDisplayName)
                 sRtf = sRtf.Replace("STARTUPSTATUS", sStatus)
                 frmMain.lblStartupItem.Text = sDisplayName
@@ -385,7 +385,7 @@ Module modStartupManager
             Else
                 sRtf = My.Resources.rtfStartupNotFound.ToString
                 sRtf = sRtf.Replace("STARTUPTYPE", frmMain.gridStartupManager.CurrentRow.Cells(2).Value)
-                sRtf = sRtf.Replace("STARTUPLOCATION", sLocation)
+                sRtf = sRtf.Replace("STARTUPLOCATION", sLocation.Replace("\", "\\"))
                 sRtf = sRtf.Replace("STARTUPDISPLAYNAME", sDisplayName)
                 sRtf = sRtf.Replace("STARTUPSTATUS", sStatus)
             End If
