@@ -68,6 +68,11 @@ Public MustInherit Class Sandbox
                   End Sub)
     End Sub
 
+    ''' <summary>Runs this on Dispose, before what was registered earlier.</summary>
+    Protected Sub OnDispose(ByVal a As Action)
+        undo.Push(a)
+    End Sub
+
     ''' <summary>
     ''' Answers the next modal box that shows a button with this text: types sTyped into its file
     ''' name box when given, then clicks the button. The box's message is added to Seen.
