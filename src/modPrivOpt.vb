@@ -752,7 +752,7 @@ Module modPrivOpt
                 ' null, and other binary data follows. Text after the first null is dropped.
                 sValData = System.Text.Encoding.Unicode.GetString(b) 'default encoding is bogus, causes null chars
                 If InStr(sValData, Chr(0)) Then sValData = Microsoft.VisualBasic.Left(sValData, InStr(sValData, Chr(0)) - 1)
-                lTotalSize = Len(b.Length)
+                lTotalSize = b.Length
                 Try
                     ' FileInfo.Length throws if the .lnk no longer exists in the Recent folder.
                     ' That entry is then skipped entirely, neither totalled nor listed.
