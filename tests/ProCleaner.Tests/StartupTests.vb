@@ -164,6 +164,8 @@ Public Class StartupTests
         Dim sFile As String = StartupFile("PcTestNote.txt", {1})
         WriteFile(Path.Combine(Application.StartupPath, "PcTestOld.1"), {1})
         AddLine(sSmList, "PcTestOld.1;" & sStartupFolder & "\PcTestOld.txt")
+        ' StartupNav reads the selected row, so the list is never left empty.
+        StartupFile("PcTestKeep.txt", {1})
         Dim frm As ProCleaner.frmMain = Manager()
 
         For Each sName As String In {"PcTestUser", "PcTestNote", "PcTestOld"}
@@ -175,7 +177,7 @@ Public Class StartupTests
         Assert.Null(Registry.CurrentUser.OpenSubKey(RUN).GetValue("PcTestUser"))
         Assert.False(File.Exists(sFile))
         Assert.DoesNotContain(File.ReadAllLines(sSmList), Function(l) l.StartsWith("PcTestOld."))
-        Assert.Empty(Rows(frm))
+        Assert.Equal({"PcTestKeep|Start Menu|Enabled"}, Rows(frm))
     End Sub
 
     <Fact>
