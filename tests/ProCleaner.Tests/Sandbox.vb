@@ -38,6 +38,8 @@ Public MustInherit Class Sandbox
             undo.Push(Sub()
                           Using k2 As RegistryKey = hive.OpenSubKey(sKey, True)
                               If old Is Nothing Then k2.DeleteValue(sName, False) Else k2.SetValue(sName, old, oldKind)
+                              ' Mono writes a changed key out later, which the end of the test run may cut off.
+                              k2.Flush()
                           End Using
                       End Sub)
         End Using
@@ -49,7 +51,11 @@ Public MustInherit Class Sandbox
         Do While sMissing.Contains("\") AndAlso hive.OpenSubKey(sMissing.Substring(0, sMissing.LastIndexOf("\"c))) Is Nothing
             sMissing = sMissing.Substring(0, sMissing.LastIndexOf("\"c))
         Loop
-        If hive.OpenSubKey(sKey) Is Nothing Then undo.Push(Sub() hive.DeleteSubKeyTree(sMissing, False))
+        ' Mono keeps the deepest key's view alive and would write it back unless it is deleted itself.
+        If hive.OpenSubKey(sKey) Is Nothing Then undo.Push(Sub()
+                                                          hive.DeleteSubKeyTree(sKey, False)
+                                                          hive.DeleteSubKeyTree(sMissing, False)
+                                                      End Sub)
         hive.CreateSubKey(sKey).Close()
     End Sub
 
