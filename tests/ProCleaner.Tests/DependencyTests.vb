@@ -10,6 +10,12 @@ Public Class DependencyTests
         Return frm
     End Function
 
+    ''' <summary>Browse, with the file typed into the dialog.</summary>
+    Private Sub Browse(ByVal frm As ProCleaner.frmMain, ByVal sFile As String)
+        Answer("Open", sFile)
+        frm.btnDependsBrowse.PerformClick()
+    End Sub
+
     Private Function Pe32(ByVal sName As String) As String
         Return PeImage.Write(Path.Combine(Root, sName), &H10B,
                              {"KERNEL32.dll", "GetTickCount", "ExitProcess", 17},
@@ -21,8 +27,7 @@ Public Class DependencyTests
         Dim frm As ProCleaner.frmMain = Viewer()
         Dim sFile As String = Pe32("app.exe")
 
-        Answer("Open", sFile)
-        frm.btnDependsBrowse.PerformClick()
+        Browse(frm, sFile)
 
         Assert.Equal(sFile, frm.txtDependsFileName.Text)
         Assert.Contains(frm.gridDependsLeft.Rows.Cast(Of DataGridViewRow), Function(r) r.Cells(0).Value = "Full Filename" AndAlso r.Cells(1).Value = sFile)
@@ -35,8 +40,7 @@ Public Class DependencyTests
     <Fact>
     Public Sub ClickOnADllListsItsFunctionsNamesFirst()
         Dim frm As ProCleaner.frmMain = Viewer()
-        Answer("Open", Pe32("app.exe"))
-        frm.btnDependsBrowse.PerformClick()
+        Browse(frm, Pe32("app.exe"))
 
         Click(frm.gridDependsRightTop, 1)
 
@@ -50,13 +54,11 @@ Public Class DependencyTests
         Dim sText As String = WriteFile(Path.Combine(Root, "notes.txt"), Text.Encoding.ASCII.GetBytes(New String("x"c, 200)))
         Dim sPe64 As String = PeImage.Write(Path.Combine(Root, "app64.exe"), &H20B, {"KERNEL32.dll", "GetTickCount"})
 
-        Answer("OK") : Answer("Open", sText)
-        frm.btnDependsBrowse.PerformClick()
+        Answer("OK") : Browse(frm, sText)
         Assert.Contains(frm.gridDependsLeft.Rows.Cast(Of DataGridViewRow), Function(r) r.Cells(1).Value = sText)
         Assert.Empty(frm.gridDependsRightTop.Rows)
 
-        Answer("OK") : Answer("Open", sPe64)
-        frm.btnDependsBrowse.PerformClick()
+        Answer("OK") : Browse(frm, sPe64)
         Assert.Contains(frm.gridDependsLeft.Rows.Cast(Of DataGridViewRow), Function(r) r.Cells(1).Value = sPe64)
 
         Assert.Equal(2, Seen.Count)
@@ -68,11 +70,9 @@ Public Class DependencyTests
     <Fact>
     Public Sub ASecondFileReplacesTheFirstAndCancelChangesNothing()
         Dim frm As ProCleaner.frmMain = Viewer()
-        Answer("Open", Pe32("first.exe"))
-        frm.btnDependsBrowse.PerformClick()
+        Browse(frm, Pe32("first.exe"))
         Dim sSecond As String = GetType(ProCleaner.frmMain).Assembly.Location
-        Answer("Open", sSecond)
-        frm.btnDependsBrowse.PerformClick()
+        Browse(frm, sSecond)
 
         Answer("Cancel")
         frm.btnDependsBrowse.PerformClick()
