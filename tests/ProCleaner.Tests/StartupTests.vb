@@ -130,9 +130,15 @@ Public Class StartupTests
         Assert.Contains("PcTestNote|Start Menu|Disabled", Rows(frm))
     End Sub
 
+    ''' <summary>Makes sure the Run value that Enable will write is gone again on Dispose.</summary>
+    Private Sub EnableWillWrite(ByVal sName As String)
+        SetValue(Registry.CurrentUser, RUN, sName, "")
+        Registry.CurrentUser.OpenSubKey(RUN, True).DeleteValue(sName)
+    End Sub
+
     <Fact>
     Public Sub EnablePutsTheFileAndTheValueBackAndDropsTheirLines()
-        MakeKey(Registry.CurrentUser, RUN)
+        EnableWillWrite("PcTestUser")
         Dim sFile As String = Path.Combine(sStartupFolder, "PcTestNote.txt")
         Keep(sFile)
         WriteFile(Path.Combine(Application.StartupPath, "PcTestNote.1"), {1})
@@ -147,15 +153,11 @@ Public Class StartupTests
         Answer("Yes")
         ProCleaner.modStartupManager.StartupEnable()
 
-        Try
-            Assert.True(File.Exists(sFile))
-            Assert.Equal("C:\Tools\user.exe -x", Registry.CurrentUser.OpenSubKey(RUN).GetValue("PcTestUser"))
-            Assert.DoesNotContain(File.ReadAllLines(sSmList), Function(l) l.StartsWith("PcTestNote."))
-            Assert.DoesNotContain(File.ReadAllLines(sRegList), Function(l) l.Contains(";PcTestUser;"))
-            Assert.Contains("PcTestNote|Start Menu|Enabled", Rows(frm))
-        Finally
-            Registry.CurrentUser.OpenSubKey(RUN, True).DeleteValue("PcTestUser", False)
-        End Try
+        Assert.True(File.Exists(sFile))
+        Assert.Equal("C:\Tools\user.exe -x", Registry.CurrentUser.OpenSubKey(RUN).GetValue("PcTestUser"))
+        Assert.DoesNotContain(File.ReadAllLines(sSmList), Function(l) l.StartsWith("PcTestNote."))
+        Assert.DoesNotContain(File.ReadAllLines(sRegList), Function(l) l.Contains(";PcTestUser;"))
+        Assert.Contains("PcTestNote|Start Menu|Enabled", Rows(frm))
     End Sub
 
     <Fact>
@@ -182,7 +184,7 @@ Public Class StartupTests
 
     <Fact>
     Public Sub ListLinesSplitOnTheirFirstSemicolonsAndEnableDropsOnlyItsOwnLine()
-        MakeKey(Registry.CurrentUser, RUN)
+        EnableWillWrite("PcTestUser")
         AddLine(sRegList, "no separator here")
         AddLine(sRegList, "HKEY_CURRENT_USER\" & RUN & ";PcTestUser;C:\Tools\user.exe -a;b")
         AddLine(sRegList, "HKEY_CURRENT_USER\" & RUN & ";PcTestOther;C:\Tools\other.exe")
@@ -192,15 +194,11 @@ Public Class StartupTests
         Answer("Yes")
         ProCleaner.modStartupManager.StartupEnable()
 
-        Try
-            Assert.Equal("C:\Tools\user.exe -a;b", Registry.CurrentUser.OpenSubKey(RUN).GetValue("PcTestUser"))
-            Dim lines() As String = File.ReadAllLines(sRegList)
-            Assert.Contains("no separator here", lines)
-            Assert.Contains("HKEY_CURRENT_USER\" & RUN & ";PcTestOther;C:\Tools\other.exe", lines)
-            Assert.DoesNotContain(lines, Function(l) l.Contains(";PcTestUser;"))
-        Finally
-            Registry.CurrentUser.OpenSubKey(RUN, True).DeleteValue("PcTestUser", False)
-        End Try
+        Assert.Equal("C:\Tools\user.exe -a;b", Registry.CurrentUser.OpenSubKey(RUN).GetValue("PcTestUser"))
+        Dim lines() As String = File.ReadAllLines(sRegList)
+        Assert.Contains("no separator here", lines)
+        Assert.Contains("HKEY_CURRENT_USER\" & RUN & ";PcTestOther;C:\Tools\other.exe", lines)
+        Assert.DoesNotContain(lines, Function(l) l.Contains(";PcTestUser;"))
     End Sub
 
     <Fact>
