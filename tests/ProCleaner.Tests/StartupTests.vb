@@ -76,10 +76,13 @@ Public Class StartupTests
 
         Dim frm As ProCleaner.frmMain = Manager()
 
+        ' Enabled registry entries (HKLM, then HKCU Run and RunOnce), disabled ones, then the
+        ' Startup folder's files in the folder's own order, then the disabled files.
         Const MISSING As String = "|Registry|Missing - Recommend Remove"
-        Assert.Equal({"PcTestMachine" & MISSING, "PcTestUser" & MISSING, "PcTestOnce" & MISSING, "PcTestOff" & MISSING,
-                      "PcTestNote|Start Menu|Enabled", "PcTestTool|Start Menu|Enabled", "PcTestOld|Start Menu|Disabled"},
-                     Rows(frm).OrderBy(Function(r) If(r.Contains("Start Menu"), 1, 0)).ThenBy(Function(r) If(r.EndsWith("Disabled") OrElse r.StartsWith("PcTestOff"), 1, 0)).ThenBy(Function(r) If(r.StartsWith("PcTestMachine"), 0, 1)))
+        Dim listed() As String = Rows(frm)
+        Assert.Equal({"PcTestMachine" & MISSING, "PcTestUser" & MISSING, "PcTestOnce" & MISSING, "PcTestOff" & MISSING}, listed.Take(4))
+        Assert.Equal({"PcTestNote|Start Menu|Enabled", "PcTestTool|Start Menu|Enabled"}, listed.Skip(4).Take(2).OrderBy(Function(r) r))
+        Assert.Equal({"PcTestOld|Start Menu|Disabled"}, listed.Skip(6))
     End Sub
 
     <Fact>
