@@ -388,6 +388,7 @@ Module modStartupManager
                 sRtf = sRtf.Replace("STARTUPLOCATION", sLocation.Replace("\", "\\"))
                 sRtf = sRtf.Replace("STARTUPDISPLAYNAME", sDisplayName)
                 sRtf = sRtf.Replace("STARTUPSTATUS", sStatus)
+                frmMain.lblStartupItem.Text = sDisplayName
             End If
 
             frmMain.rtbStartup.Rtf = sRtf

@@ -102,6 +102,7 @@ Public Class StartupTests
         Assert.Equal({False, True, True}, Buttons(frm))
 
         Pick(frm, "PcTestUser")
+        Assert.Equal("PcTestUser", frm.lblStartupItem.Text)
         Assert.Contains("Location: HKEY_CURRENT_USER\" & RUN, frm.rtbStartup.Text, StringComparison.OrdinalIgnoreCase)
         Assert.Contains("The startup file was not found.", frm.rtbStartup.Text)
         Assert.Equal({False, False, True}, Buttons(frm))
