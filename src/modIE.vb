@@ -46,6 +46,10 @@ Module modIE
     Public Function FindNextUrlCacheEntry(ByVal hFind As System.IntPtr, ByVal lpNextCacheEntryInfo As System.IntPtr, ByRef lpdwNextCacheEntryInfoBufferSize As Integer) As Boolean
     End Function
 
+    <DllImport("wininet.dll", SetLastError:=True)> _
+    Public Function FindCloseUrlCache(ByVal hEnumHandle As System.IntPtr) As Boolean
+    End Function
+
     <DllImport("wininet.dll", EntryPoint:="DeleteUrlCacheEntryA", CharSet:=CharSet.Auto, SetLastError:=True, CallingConvention:=CallingConvention.StdCall)> _
     Public Function DeleteUrlCacheEntry(ByVal lpszUrlName As System.IntPtr) As Boolean
     End Function
@@ -76,35 +80,18 @@ Module modIE
         Dim pHandle As IntPtr = FindFirstUrlCacheEntry("", IntPtr.Zero, iCacheBuffer)
         pCacheEntry = Marshal.AllocHGlobal(iCacheBuffer)
         pHandle = FindFirstUrlCacheEntry("", pCacheEntry, iCacheBuffer)
-        Dim IECacheEntryInfo As INTERNET_CACHE_ENTRY_INFOA = DirectCast(Marshal.PtrToStructure(pCacheEntry, GetType(INTERNET_CACHE_ENTRY_INFOA)), INTERNET_CACHE_ENTRY_INFOA)
+        ' The first entry is sorted by the loop's first pass like every other; an empty cache
+        ' gives no handle and no entry.
+        fOK = pHandle <> 0
+        Dim IECacheEntryInfo As INTERNET_CACHE_ENTRY_INFOA
 
         Dim sURL As String
         Dim sFile As String
 
-        sURL = Marshal.PtrToStringAnsi(IECacheEntryInfo.lpszSourceUrlName)
-        sFile = Marshal.PtrToStringAnsi(IECacheEntryInfo.lpszLocalFileName)
-        f = New FileInfo(sFile)
-        lIECacheItemCount += 1
-        ReDim Preserve IECacheItems(lIECacheItemCount)
-        IECacheItems(lIECacheItemCount).sFile = sFile
-        IECacheItems(lIECacheItemCount).sURL = sURL
-        IECacheItems(lIECacheItemCount).sSize = sBytesToString(f.Length)
-
-        ' The loop ends when the handle is zero or the last call reported that no entries are
-        ' left.
+        ' Each pass records the entry read last, then reads the next one. The loop ends when the
+        ' handle is zero or the last call reported that no entries are left.
         Do While pHandle <> 0 And Not Marshal.GetLastWin32Error() = ERROR_NO_MORE_ITEMS
             Application.DoEvents()
-
-            pCacheEntry = Marshal.AllocHGlobal(iCacheBuffer)
-            fOK = FindNextUrlCacheEntry(pHandle, pCacheEntry, iCacheBuffer)
-
-            ' On a too-small buffer, the call is retried once with 4096 bytes. If it still
-            ' fails, fOK stays False and the entry is not recorded.
-            If Marshal.GetLastWin32Error() = ERROR_INSUFFICIENT_BUFFER Then
-                iCacheBuffer = 4096
-                pCacheEntry = Marshal.AllocHGlobal(iCacheBuffer)
-                fOK = FindNextUrlCacheEntry(pHandle, pCacheEntry, iCacheBuffer)
-            End If
 
             If fOK Then
                 'Copy Strings to memory
@@ -178,7 +165,22 @@ Module modIE
                 End If
             End If
 
+            ' The entry's strings have been copied, so its buffer is freed before the next read.
+            Marshal.FreeHGlobal(pCacheEntry)
+            pCacheEntry = Marshal.AllocHGlobal(iCacheBuffer)
+            fOK = FindNextUrlCacheEntry(pHandle, pCacheEntry, iCacheBuffer)
+
+            ' On a too-small buffer, the call is retried once with 4096 bytes. If it still
+            ' fails, fOK stays False and the entry is not recorded.
+            If Not fOK AndAlso Marshal.GetLastWin32Error() = ERROR_INSUFFICIENT_BUFFER Then
+                iCacheBuffer = 4096
+                Marshal.FreeHGlobal(pCacheEntry)
+                pCacheEntry = Marshal.AllocHGlobal(iCacheBuffer)
+                fOK = FindNextUrlCacheEntry(pHandle, pCacheEntry, iCacheBuffer)
+            End If
         Loop
+        Marshal.FreeHGlobal(pCacheEntry)
+        If pHandle <> 0 Then FindCloseUrlCache(pHandle)
 
         Return lRetVal
     End Function

@@ -102,7 +102,7 @@ Module modPrivOpt
         FS_RFLs(1).sRegKey = "Software\Yahoo\Companion\SearchHistory"
         FS_RFLs(1).fURLDecode = True
 
-        lBT_RFLs = 1
+        lFS_RFLs = 1
     End Sub
     Public Sub InitBT_RFLs()
         ReDim Preserve BT_RFLs(1)
@@ -494,6 +494,7 @@ Module modPrivOpt
                         ' The URL is passed as an ANSI copy in unmanaged memory.
                         Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(IECookies(lIter).sURL)
                         DeleteUrlCacheEntry(ptr)
+                        Marshal.FreeHGlobal(ptr)
                     Catch ex As Exception
                     End Try
 
@@ -502,6 +503,7 @@ Module modPrivOpt
                     Try
                         Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(IEHistItems(lIter).sURL)
                         DeleteUrlCacheEntry(ptr)
+                        Marshal.FreeHGlobal(ptr)
                     Catch ex As Exception
                     End Try
 
@@ -510,9 +512,12 @@ Module modPrivOpt
                     Try
                         Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(IECacheItems(lIter).sURL)
                         DeleteUrlCacheEntry(ptr)
+                        Marshal.FreeHGlobal(ptr)
                     Catch ex As Exception
                     End Try
             End Select
+            ' Each registry row opens its own key, which is closed once the row is done.
+            If rKey IsNot Nothing Then rKey.Close() : rKey = Nothing
         Next
 
         ' Each folder is wiped at its top level only. Any failure, such as a locked file, stops
@@ -741,6 +746,7 @@ Module modPrivOpt
         sRecentFolder = System.Environment.GetFolderPath(System.Environment.SpecialFolder.Recent)
         Dim rKey As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\" & _
                                                                   "Explorer\RecentDocs")
+        If rKey Is Nothing Then Exit Sub
         Dim b() As Byte
         Dim sValName As String, sValData As String, sFilesize As String
         Dim fInfo As FileInfo, lTotalSize As Long
@@ -775,6 +781,8 @@ Module modPrivOpt
     Public Sub GenList_recentStartMenuRun()
         Dim rKey As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\" & _
                                                                   "Explorer\RunMRU")
+        ' A profile that has never used the Run box has no such key, and nothing to list.
+        If rKey Is Nothing Then Exit Sub
 
         Dim sValData As String, sFilesize As String, sValName As String
         For Each sValName In rKey.GetValueNames() 'loop through each value in key

@@ -1,4 +1,4 @@
-/* Stand-in for the three URL cache functions of Windows' wininet.dll that modIE imports,
+/* Stand-in for the four URL cache functions of Windows' wininet.dll that modIE imports,
  * built off Windows as libwininet.so beside the exe. The cache is the file "index" in the
  * folder that the environment variable WININET_CACHE names: one entry a line, as
  * URL <tab> local file (may be empty) <tab> last access time (Unix seconds).
@@ -115,6 +115,19 @@ int FindNextUrlCacheEntryA(search *s, void *buf, int *size)
     }
     if (!fill(&s->e[s->next], buf, size)) return 0;
     s->next++;
+    return 1;
+}
+
+/* Ends a search that FindFirstUrlCacheEntryA began. */
+int FindCloseUrlCache(search *s)
+{
+    for (int i = 0; i < s->count; i++) {
+        free(s->e[i].url);
+        free(s->e[i].file);
+    }
+    free(s->e);
+    free(s);
+    errno = 0;
     return 1;
 }
 

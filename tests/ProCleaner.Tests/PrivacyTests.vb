@@ -91,9 +91,9 @@ Public Class PrivacyTests
                       "app.exe  -  C:\Docs", "C:\Docs\n.txt", "notepad\1", "PcTestReport", "C:\Docs\a.zip", "C:\Temp"},
                      Column(frm.gridPrivOpt, 2).Select(Function(s) s.Split({" on "}, StringSplitOptions.None)(0)))
         ' Cookie and cache files, history entries, temp files, recent documents and utility values
-        ' count; the first cache entry, log files and the Windows lists do not.
+        ' count; log files and the Windows lists do not.
         Assert.Equal("History Eraser Report" & vbNewLine & vbNewLine &
-                     "Total Space to be Gained: " & (12 + iEntrySize + 6 + 4 + 5 + 29 + 15 + 7) & " B" & vbNewLine & vbNewLine &
+                     "Total Space to be Gained: " & (5 + 12 + iEntrySize + 6 + 4 + 5 + 29 + 15 + 7) & " B" & vbNewLine & vbNewLine &
                      "Number of IE Cookies: 1" & vbNewLine & "Number of IE Temporary Internet Files: 2" & vbNewLine &
                      "Number of IE History Entries: 1" & vbNewLine & "Number of Windows Recent Items: 4" & vbNewLine &
                      "Number of General Recent Items: 2", frm.txtPrivOptReport.Text)
@@ -156,7 +156,35 @@ Public Class PrivacyTests
         Assert.Equal({"site.org/", "Cookie:nobody/"}, ProCleaner.modIE.IECookies.Skip(1).Select(Function(c) c.sDomain))
         Assert.Equal({"VISITED: bob@http://site.org/"}, ProCleaner.modIE.IEHistItems.Skip(1).Select(Function(h) h.sURL))
         Assert.Equal({"http://localhost/first", "http://site.org/page.htm"}, ProCleaner.modIE.IECacheItems.Skip(1).Select(Function(c) c.sURL))
-        Assert.Equal(5 + 1 + iEntrySize + 7, lTotal)
+        Assert.Equal(5 + 5 + 1 + iEntrySize + 7, lTotal)
+    End Sub
+
+    <Fact>
+    Public Sub TheFirstCacheEntryIsSortedLikeTheRest()
+        Cache({"Visited: bob@http://site.org/"}, {"http://site.org/page.htm", "1234567"})
+
+        ProCleaner.modIE.lGetIECacheItems(False, True, False)
+
+        Assert.Equal({"Visited: bob@http://site.org/"}, ProCleaner.modIE.IEHistItems.Skip(1).Select(Function(h) h.sURL))
+        Assert.Empty(ProCleaner.modIE.IECacheItems.Skip(1))
+    End Sub
+
+    <Fact>
+    Public Sub AScanPassesOverAnEmptyCacheAndAMissingRunHistory()
+        ' The values are put back on Dispose, after the key is made again.
+        Dim sRunMru As String = EXPLORER & "RunMRU"
+        Using k As RegistryKey = Registry.CurrentUser.OpenSubKey(sRunMru)
+            For Each sName As String In k.GetValueNames()
+                SetValue(Registry.CurrentUser, sRunMru, sName, k.GetValue(sName), k.GetValueKind(sName))
+            Next
+        End Using
+        Registry.CurrentUser.DeleteSubKeyTree(sRunMru)
+        OnDispose(Sub() Registry.CurrentUser.CreateSubKey(sRunMru).Close())
+
+        Dim frm As ProCleaner.frmMain = Scan()
+
+        Assert.Contains("Number of IE Temporary Internet Files: 0", frm.txtPrivOptReport.Text)
+        Assert.DoesNotContain(Listed(frm), Function(r) r.StartsWith("Recent Command"))
     End Sub
 
     <Fact>
