@@ -14,9 +14,9 @@ Module modDependencies
     Sub DependsBrowse()
         Dim sFilename As String
 
-        ' The dialog result is not checked. A cancelled dialog is detected only by an empty
-        ' FileName.
-        frmMain.ofdDepends.ShowDialog()
+        ' A cancelled dialog keeps the last FileName, so its result is checked as well as an
+        ' empty FileName.
+        If frmMain.ofdDepends.ShowDialog() = DialogResult.Cancel Then Exit Sub
 
         If frmMain.ofdDepends.FileName = "" Then Exit Sub
 
@@ -120,9 +120,9 @@ Module modDependencies
                     frmMain.gridDependsRightTop.Rows.Insert(frmMain.gridDependsRightTop.Rows.Count, sRow)
                 End If
             Next
-            ' This fills the function list for the current row. DllNav reads CurrentRow, so at
-            ' least one named import must have been added.
-            DllNav()
+            ' This fills the function list for the current row. DllNav reads CurrentRow, which
+            ' exists only when at least one named import has been added.
+            If frmMain.gridDependsRightTop.CurrentRow IsNot Nothing Then DllNav()
         End If
     End Sub
 

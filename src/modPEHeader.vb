@@ -105,190 +105,191 @@ Module modPEHeader
         End Property
 
         Public Sub LoadPEFile(ByVal sFile As String)
-            Dim br As New BinaryReader(File.Open(sFile, FileMode.Open, FileAccess.Read, FileShare.Read))
+            Using br As New BinaryReader(File.Open(sFile, FileMode.Open, FileAccess.Read, FileShare.Read))
 
-            ' Get the offset to the location of the PE signature.
-            br.BaseStream.Seek(PE_SIGNATURE_OFFSET_LOCATION, SeekOrigin.Begin)
+                ' Get the offset to the location of the PE signature.
+                br.BaseStream.Seek(PE_SIGNATURE_OFFSET_LOCATION, SeekOrigin.Begin)
 
-            ' The PE signature offset location is stored at 0x003C.
-            Dim intSignOffset As UInt16 = br.ReadUInt16
+                ' The PE signature offset location is stored at 0x003C.
+                Dim intSignOffset As UInt16 = br.ReadUInt16
 
-            ' Go to the PE signature.
-            br.BaseStream.Seek(intSignOffset, SeekOrigin.Begin)
+                ' Go to the PE signature.
+                br.BaseStream.Seek(intSignOffset, SeekOrigin.Begin)
 
-            ' Make sure we have the right signature, else throw an error.
-            Dim sPE As New String(br.ReadChars(4))
-            If sPE <> "PE" & vbNullChar & vbNullChar Then
-                Throw New ApplicationException("File does not appear to be a valid PE iamge.")
-            End If
+                ' Make sure we have the right signature, else throw an error.
+                Dim sPE As New String(br.ReadChars(4))
+                If sPE <> "PE" & vbNullChar & vbNullChar Then
+                    Throw New ApplicationException("File does not appear to be a valid PE iamge.")
+                End If
 
-            ' File header.
-            myFileHeader.Machine = br.ReadUInt16
-            myFileHeader.NumberOfSections = br.ReadUInt16
-            myFileHeader.TimeDateStamp = br.ReadUInt32
-            myFileHeader.PointerToSymbolTable = br.ReadUInt32
-            myFileHeader.NumberOfSymbols = br.ReadUInt32
-            myFileHeader.SizeOfOptionalHeader = br.ReadUInt16
-            myFileHeader.Characteristics = br.ReadUInt16
+                ' File header.
+                myFileHeader.Machine = br.ReadUInt16
+                myFileHeader.NumberOfSections = br.ReadUInt16
+                myFileHeader.TimeDateStamp = br.ReadUInt32
+                myFileHeader.PointerToSymbolTable = br.ReadUInt32
+                myFileHeader.NumberOfSymbols = br.ReadUInt32
+                myFileHeader.SizeOfOptionalHeader = br.ReadUInt16
+                myFileHeader.Characteristics = br.ReadUInt16
 
-            ' The image must have an optional header, else throw an exception.
-            If myFileHeader.SizeOfOptionalHeader < 96 Then
-                Throw New ApplicationException("File does not appear to be a valid PE iamge.")
-            End If
-            ' Optional header.
-            myOptionalHeader.Magic = br.ReadUInt16
+                ' The image must have an optional header, else throw an exception.
+                If myFileHeader.SizeOfOptionalHeader < 96 Then
+                    Throw New ApplicationException("File does not appear to be a valid PE iamge.")
+                End If
+                ' Optional header.
+                myOptionalHeader.Magic = br.ReadUInt16
 
-            ' The image must be a valid PE32 image.
-            If myOptionalHeader.Magic <> &H10B Then
-                Throw New ApplicationException("File is not a valid PE32 image.")
-            End If
-            myOptionalHeader.MajorLinkerVersion = br.ReadByte
-            myOptionalHeader.MinorLinkerVersion = br.ReadByte
-            myOptionalHeader.SizeOfCode = br.ReadUInt32
-            myOptionalHeader.SizeOfInitializedData = br.ReadUInt32
-            myOptionalHeader.SizeOfUninitializedData = br.ReadUInt32
-            myOptionalHeader.AddressOfEntryPoint = br.ReadUInt32
-            myOptionalHeader.BaseOfCode = br.ReadUInt32
-            myOptionalHeader.BaseOfData = br.ReadUInt32
-            myOptionalHeader.ImageBase = br.ReadUInt32
-            myOptionalHeader.SectionAlignment = br.ReadUInt32
-            myOptionalHeader.FileAlignment = br.ReadUInt32
-            myOptionalHeader.MajorOperatingSystemVersion = br.ReadUInt16
-            myOptionalHeader.MinorOperatingSystemVersion = br.ReadUInt16
-            myOptionalHeader.MajorImageVersion = br.ReadUInt16
-            myOptionalHeader.MinorImageVersion = br.ReadUInt16
-            myOptionalHeader.MajorSubsystemVersion = br.ReadUInt16
-            myOptionalHeader.MinorSubsystemVersion = br.ReadUInt16
-            myOptionalHeader.Win32VersionValue = br.ReadUInt32
-            myOptionalHeader.SizeOfImage = br.ReadUInt32
-            myOptionalHeader.SizeOfHeaders = br.ReadUInt32
-            myOptionalHeader.CheckSum = br.ReadUInt32
-            myOptionalHeader.Subsystem = br.ReadUInt16
-            myOptionalHeader.DllCharacteristics = br.ReadUInt16
-            myOptionalHeader.SizeOfStackReserve = br.ReadUInt32
-            myOptionalHeader.SizeOfStackCommit = br.ReadUInt32
-            myOptionalHeader.SizeOfHeapReserve = br.ReadUInt32
-            myOptionalHeader.SizeOfHeapCommit = br.ReadUInt32
-            myOptionalHeader.LoaderFlags = br.ReadUInt32
+                ' The image must be a valid PE32 image.
+                If myOptionalHeader.Magic <> &H10B Then
+                    Throw New ApplicationException("File is not a valid PE32 image.")
+                End If
+                myOptionalHeader.MajorLinkerVersion = br.ReadByte
+                myOptionalHeader.MinorLinkerVersion = br.ReadByte
+                myOptionalHeader.SizeOfCode = br.ReadUInt32
+                myOptionalHeader.SizeOfInitializedData = br.ReadUInt32
+                myOptionalHeader.SizeOfUninitializedData = br.ReadUInt32
+                myOptionalHeader.AddressOfEntryPoint = br.ReadUInt32
+                myOptionalHeader.BaseOfCode = br.ReadUInt32
+                myOptionalHeader.BaseOfData = br.ReadUInt32
+                myOptionalHeader.ImageBase = br.ReadUInt32
+                myOptionalHeader.SectionAlignment = br.ReadUInt32
+                myOptionalHeader.FileAlignment = br.ReadUInt32
+                myOptionalHeader.MajorOperatingSystemVersion = br.ReadUInt16
+                myOptionalHeader.MinorOperatingSystemVersion = br.ReadUInt16
+                myOptionalHeader.MajorImageVersion = br.ReadUInt16
+                myOptionalHeader.MinorImageVersion = br.ReadUInt16
+                myOptionalHeader.MajorSubsystemVersion = br.ReadUInt16
+                myOptionalHeader.MinorSubsystemVersion = br.ReadUInt16
+                myOptionalHeader.Win32VersionValue = br.ReadUInt32
+                myOptionalHeader.SizeOfImage = br.ReadUInt32
+                myOptionalHeader.SizeOfHeaders = br.ReadUInt32
+                myOptionalHeader.CheckSum = br.ReadUInt32
+                myOptionalHeader.Subsystem = br.ReadUInt16
+                myOptionalHeader.DllCharacteristics = br.ReadUInt16
+                myOptionalHeader.SizeOfStackReserve = br.ReadUInt32
+                myOptionalHeader.SizeOfStackCommit = br.ReadUInt32
+                myOptionalHeader.SizeOfHeapReserve = br.ReadUInt32
+                myOptionalHeader.SizeOfHeapCommit = br.ReadUInt32
+                myOptionalHeader.LoaderFlags = br.ReadUInt32
 
-            ' The image must have 16 directories; throw an error if it does not.
-            myOptionalHeader.NumberOfRvaAndSizes = br.ReadUInt32
-            If myOptionalHeader.NumberOfRvaAndSizes < 16 Then
-                Throw New ApplicationException("Invalid number of section headers.")
-            End If
+                ' The image must have 16 directories; throw an error if it does not.
+                myOptionalHeader.NumberOfRvaAndSizes = br.ReadUInt32
+                If myOptionalHeader.NumberOfRvaAndSizes < 16 Then
+                    Throw New ApplicationException("Invalid number of section headers.")
+                End If
 
-            ' Read directories.
-            For j As Integer = 0 To 15
-                myDataDirectories(j).VirtualAddress = br.ReadUInt32
-                myDataDirectories(j).Size = br.ReadUInt32
-            Next
+                ' Read directories.
+                For j As Integer = 0 To 15
+                    myDataDirectories(j).VirtualAddress = br.ReadUInt32
+                    myDataDirectories(j).Size = br.ReadUInt32
+                Next
 
-            ' Read section headers.
-            ReDim Preserve mySectionHeaders(myFileHeader.NumberOfSections - 1)
-            For j As Integer = 0 To myFileHeader.NumberOfSections - 1
-                With mySectionHeaders(j)
-                    .Name = New String(br.ReadChars(8))
-                    .VirtualSize = br.ReadUInt32
-                    .VirtualAddress = br.ReadUInt32
-                    .SizeOfRawData = br.ReadUInt32
-                    .PointerToRawData = br.ReadUInt32
-                    .PointerToRelocations = br.ReadUInt32
-                    .PointerToLineNumbers = br.ReadUInt32
-                    .NumberOfReloactions = br.ReadUInt16
-                    .NumberOfLineNumbers = br.ReadUInt16
-                    .Characteristics = br.ReadUInt32
-                End With
-            Next
+                ' Read section headers.
+                ReDim Preserve mySectionHeaders(myFileHeader.NumberOfSections - 1)
+                For j As Integer = 0 To myFileHeader.NumberOfSections - 1
+                    With mySectionHeaders(j)
+                        .Name = New String(br.ReadChars(8))
+                        .VirtualSize = br.ReadUInt32
+                        .VirtualAddress = br.ReadUInt32
+                        .SizeOfRawData = br.ReadUInt32
+                        .PointerToRawData = br.ReadUInt32
+                        .PointerToRelocations = br.ReadUInt32
+                        .PointerToLineNumbers = br.ReadUInt32
+                        .NumberOfReloactions = br.ReadUInt16
+                        .NumberOfLineNumbers = br.ReadUInt16
+                        .Characteristics = br.ReadUInt32
+                    End With
+                Next
 
-            ' Before reading the import directory entries make sure that
-            ' there is a section that contains data. Otherwise throw an exception.
-            If myFileHeader.NumberOfSections < 2 OrElse mySectionHeaders(1).SizeOfRawData = 0 Then
-                Throw New ArgumentException("No Import Table Found.")
-            End If
+                ' Before reading the import directory entries make sure that
+                ' the image has an import table. Otherwise throw an exception.
+                If myDataDirectories(1).Size = 0 Then
+                    Throw New ArgumentException("No Import Table Found.")
+                End If
 
-            ' Start reading the import directory table.
-            Dim nEntries As Integer = 0
-            br.BaseStream.Seek(RvaToOffset(myDataDirectories(1).VirtualAddress), SeekOrigin.Begin)
+                ' Start reading the import directory table.
+                Dim nEntries As Integer = 0
+                br.BaseStream.Seek(RvaToOffset(myDataDirectories(1).VirtualAddress), SeekOrigin.Begin)
 
-            ' The start and end of the import directory table.
-            Dim entriesStart As Integer = CInt(br.BaseStream.Position)
-            Dim entriesEnd As Integer = CInt(CLng(myDataDirectories(1).Size) + entriesStart)
+                ' The start and end of the import directory table.
+                Dim entriesStart As Integer = CInt(br.BaseStream.Position)
+                Dim entriesEnd As Integer = CInt(CLng(myDataDirectories(1).Size) + entriesStart)
 
-            ' Read until a null entry is encountered or reached the end of the 
-            ' import direcotry table.
-            Do
-                ReDim Preserve myImportDirectoryEntries(nEntries)
-                ReDim Preserve myDLLImports(nEntries)
-                With myImportDirectoryEntries(nEntries)
-                    .ImportLookupTableRVA = br.ReadUInt32
-                    .TimeDateStamp = br.ReadUInt32
-                    .ForwarderChain = br.ReadUInt32
-                    .NameRVA = br.ReadUInt32
-                    .ImportAddressTableRVA = br.ReadUInt32
-                    If .NameRVA > 0 Then
-                        Dim saveImportDirectoryPos As UInt32 = CUInt(br.BaseStream.Position)
-                        ' Read the module name.
-                        myDLLImports(nEntries).Name = StringFromRVA(.NameRVA, br)
+                ' Read until a null entry is encountered or reached the end of the 
+                ' import direcotry table.
+                Do
+                    ReDim Preserve myImportDirectoryEntries(nEntries)
+                    ReDim Preserve myDLLImports(nEntries)
+                    With myImportDirectoryEntries(nEntries)
+                        .ImportLookupTableRVA = br.ReadUInt32
+                        .TimeDateStamp = br.ReadUInt32
+                        .ForwarderChain = br.ReadUInt32
+                        .NameRVA = br.ReadUInt32
+                        .ImportAddressTableRVA = br.ReadUInt32
+                        If .NameRVA > 0 Then
+                            Dim saveImportDirectoryPos As UInt32 = CUInt(br.BaseStream.Position)
+                            ' Read the module name.
+                            myDLLImports(nEntries).Name = StringFromRVA(.NameRVA, br)
 
-                        ' Read the import lookup table for the current module...
-                        Dim importLookupTableOffset As UInt32 = RvaToOffset(.ImportLookupTableRVA)
-                        Dim dwLookupEntryVal As UInt32
-                        Dim dwNumImportsByOrdinal As Integer
-                        Dim dwNumImportsByName As Integer
-                        Dim dwHintNameTableRVA As UInt32
-                        Dim dwHintNameOffset As UInt32
-                        Dim bHintName As Byte
-                        Dim szHintNameValue As String
-                        br.BaseStream.Position = importLookupTableOffset
-                        dwLookupEntryVal = br.ReadUInt32
-                        dwNumImportsByOrdinal = 0
-                        dwNumImportsByName = 0
-                        myDLLImports(nEntries).fName = False
-                        myDLLImports(nEntries).fOrd = False
-                        Do Until dwLookupEntryVal = 0
-                            ' if the imported function is based on an ordinal
-                            If dwLookupEntryVal And &H80000000 Then
-                                myDLLImports(nEntries).fOrd = True
-                                ReDim Preserve _
-                                    myDLLImports(nEntries).ImportsByOrdinal(dwNumImportsByOrdinal)
-                                myDLLImports(nEntries).ImportsByOrdinal(dwNumImportsByOrdinal) =
-                                    CInt(dwLookupEntryVal And &H7FFFFFFF)
-                                dwNumImportsByOrdinal += 1
-                            Else ' else it is by name
-                                dwHintNameTableRVA = dwLookupEntryVal And &H7FFFFFFF
-                                dwHintNameOffset = CUInt(br.BaseStream.Position)
-                                br.BaseStream.Position = RvaToOffset(dwHintNameTableRVA)
-                                br.ReadInt16()
-                                szHintNameValue = ""
-                                bHintName = br.ReadByte()
-                                Do Until bHintName = 0
-                                    szHintNameValue = szHintNameValue & Chr(bHintName)
-                                    bHintName = br.ReadByte()
-                                Loop
-                                br.BaseStream.Position = dwHintNameOffset
-                                myDLLImports(nEntries).fName = True
-                                ReDim Preserve _
-                                    myDLLImports(nEntries).ImportsByName(dwNumImportsByName)
-                                myDLLImports(nEntries).ImportsByName(dwNumImportsByName) = szHintNameValue
-                                dwNumImportsByName += 1
-                            End If
-                            ' Read the next lookup table entry.
+                            ' Read the import lookup table for the current module...
+                            Dim importLookupTableOffset As UInt32 = RvaToOffset(.ImportLookupTableRVA)
+                            Dim dwLookupEntryVal As UInt32
+                            Dim dwNumImportsByOrdinal As Integer
+                            Dim dwNumImportsByName As Integer
+                            Dim dwHintNameTableRVA As UInt32
+                            Dim dwHintNameOffset As UInt32
+                            Dim bHintName As Byte
+                            Dim szHintNameValue As String
+                            br.BaseStream.Position = importLookupTableOffset
                             dwLookupEntryVal = br.ReadUInt32
-                        Loop
-                        ' Reset the file pointer.
-                        br.BaseStream.Position = saveImportDirectoryPos
+                            dwNumImportsByOrdinal = 0
+                            dwNumImportsByName = 0
+                            myDLLImports(nEntries).fName = False
+                            myDLLImports(nEntries).fOrd = False
+                            Do Until dwLookupEntryVal = 0
+                                ' if the imported function is based on an ordinal
+                                If dwLookupEntryVal And &H80000000 Then
+                                    myDLLImports(nEntries).fOrd = True
+                                    ReDim Preserve _
+                                        myDLLImports(nEntries).ImportsByOrdinal(dwNumImportsByOrdinal)
+                                    myDLLImports(nEntries).ImportsByOrdinal(dwNumImportsByOrdinal) =
+                                        CInt(dwLookupEntryVal And &H7FFFFFFF)
+                                    dwNumImportsByOrdinal += 1
+                                Else ' else it is by name
+                                    dwHintNameTableRVA = dwLookupEntryVal And &H7FFFFFFF
+                                    dwHintNameOffset = CUInt(br.BaseStream.Position)
+                                    br.BaseStream.Position = RvaToOffset(dwHintNameTableRVA)
+                                    br.ReadInt16()
+                                    szHintNameValue = ""
+                                    bHintName = br.ReadByte()
+                                    Do Until bHintName = 0
+                                        szHintNameValue = szHintNameValue & Chr(bHintName)
+                                        bHintName = br.ReadByte()
+                                    Loop
+                                    br.BaseStream.Position = dwHintNameOffset
+                                    myDLLImports(nEntries).fName = True
+                                    ReDim Preserve _
+                                        myDLLImports(nEntries).ImportsByName(dwNumImportsByName)
+                                    myDLLImports(nEntries).ImportsByName(dwNumImportsByName) = szHintNameValue
+                                    dwNumImportsByName += 1
+                                End If
+                                ' Read the next lookup table entry.
+                                dwLookupEntryVal = br.ReadUInt32
+                            Loop
+                            ' Reset the file pointer.
+                            br.BaseStream.Position = saveImportDirectoryPos
 
-                    End If
-                End With
-                nEntries += 1
-            Loop While myImportDirectoryEntries(nEntries - 1).NameRVA > 0 _
-                        And br.BaseStream.Position < entriesEnd
+                        End If
+                    End With
+                    nEntries += 1
+                Loop While myImportDirectoryEntries(nEntries - 1).NameRVA > 0 _
+                            And br.BaseStream.Position < entriesEnd
 
-            ' Adjust the entry and name counter so it points to the last empty entry and remove the
-            ' empty entries in the dll and entry name arrays.
-            nEntries -= 1
-            ReDim Preserve myImportDirectoryEntries(nEntries)
-            ReDim Preserve myDLLImports(nEntries)
+                ' Adjust the entry and name counter so it counts the named entries only, and remove the
+                ' empty entry that ends the table from the dll and entry name arrays.
+                If myImportDirectoryEntries(nEntries - 1).NameRVA = 0 Then nEntries -= 1
+                ReDim Preserve myImportDirectoryEntries(nEntries - 1)
+                ReDim Preserve myDLLImports(nEntries - 1)
+            End Using
 
         End Sub
 

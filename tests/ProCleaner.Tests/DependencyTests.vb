@@ -84,7 +84,19 @@ Public Class DependencyTests
     End Sub
 
     <Fact>
-    Public Sub AnImportTableOutsideTheSectionsOrWithoutASecondSectionIsRefused()
+    Public Sub TheTablesEmptyLastEntryIsNoDllAndAFileWithoutDllsShowsNone()
+        Dim pe As New ProCleaner.modPEHeader.PE_COFF_HEADER()
+        pe.LoadPEFile(Pe32("app.exe"))
+        Assert.Equal({"KERNEL32.dll", "USER32.dll"}, pe.DllImports.Select(Function(d) d.Name))
+
+        Dim frm As ProCleaner.frmMain = Viewer()
+        Browse(frm, PeImage.Write(Path.Combine(Root, "none.exe"), &H10B))
+        Assert.Empty(frm.gridDependsRightTop.Rows)
+        Assert.Empty(frm.gridDependsRightBottom.Rows)
+    End Sub
+
+    <Fact>
+    Public Sub AnImportTableOutsideTheSectionsOrMissingIsRefused()
         Dim sFile As String = Pe32("app.exe")
         Dim b() As Byte = File.ReadAllBytes(sFile)
         b(&H101) = &H90
@@ -92,9 +104,9 @@ Public Class DependencyTests
         Dim ex As Exception = Assert.ThrowsAny(Of Exception)(Sub() Call New ProCleaner.modPEHeader.PE_COFF_HEADER().LoadPEFile(sFile))
         Assert.Equal("Invalid RVA adddress.", ex.Message)
 
-        ' LoadPEFile leaves its file open, so the second image is another file.
-        b(&H101) = &H20 : b(&H86) = 1
-        sFile = WriteFile(Path.Combine(Root, "one-section.exe"), b)
+        ' LoadPEFile closes its file, also when it refuses it, so the same file is written anew.
+        b(&H101) = &H20 : b(&H104) = 0
+        File.WriteAllBytes(sFile, b)
         ex = Assert.Throws(Of ArgumentException)(Sub() Call New ProCleaner.modPEHeader.PE_COFF_HEADER().LoadPEFile(sFile))
         Assert.Equal("No Import Table Found.", ex.Message)
     End Sub
