@@ -70,8 +70,13 @@ Module modStartupManager
                     Dim Shortcut As New ShellShortcut(StartupFolder + "\" + fileinfo.Name)
                     SMStartups(lSMStartups).sLinkTarget = Shortcut.Path
 
-                    ' For shortcuts, the target's icon replaces the shortcut's own icon.
-                    SMStartups(lSMStartups).startupIcon = System.Drawing.Icon.ExtractAssociatedIcon(Shortcut.Path)
+                    ' For shortcuts, the target's icon replaces the shortcut's own icon. A missing or
+                    ' empty target keeps the shortcut's own icon.
+                    Try
+                        SMStartups(lSMStartups).startupIcon = System.Drawing.Icon.ExtractAssociatedIcon(Shortcut.Path)
+                    Catch
+                    End Try
+                    Shortcut.Dispose()
                 Else
                     SMStartups(lSMStartups).fIsLink = False
                     SMStartups(lSMStartups).sLinkTarget = StartupFolder & "\" & fileinfo.Name
@@ -89,55 +94,57 @@ Module modStartupManager
             IO.File.WriteAllText(Application.StartupPath & "\smsdisabled", "")
         End If
 
-        Dim rStreamReader As IO.StreamReader
-        rStreamReader = IO.File.OpenText(Application.StartupPath & "\smsdisabled")
+        Using rStreamReader As IO.StreamReader = IO.File.OpenText(Application.StartupPath & "\smsdisabled")
 
-        Dim sLine, sDisplayName, sBackup, sSource As String
+            Dim sLine, sDisplayName, sBackup, sSource As String
 
-        Do While Not rStreamReader.EndOfStream
-            sLine = rStreamReader.ReadLine
+            Do While Not rStreamReader.EndOfStream
+                sLine = rStreamReader.ReadLine
 
-            lSMStartups = lSMStartups + 1
-            ReDim Preserve SMStartups(lSMStartups)
+                lSMStartups = lSMStartups + 1
+                ReDim Preserve SMStartups(lSMStartups)
 
-            ' Every line must contain a ';'. The part before the first ';' is the backup file name
-            ' and the rest is the original full path.
-            sDisplayName = Left$(sLine, InStr(sLine, ";") - 1)
-            sLine = sLine.Replace(sDisplayName & ";", "")
-            sSource = sLine
+                ' Every line must contain a ';'. The part before the first ';' is the backup file name
+                ' and the rest is the original full path.
+                sDisplayName = Left$(sLine, InStr(sLine, ";") - 1)
+                sLine = sLine.Replace(sDisplayName & ";", "")
+                sSource = sLine
 
-            SMStartups(lSMStartups).sBackup = sDisplayName & ";" & sSource
+                SMStartups(lSMStartups).sBackup = sDisplayName & ";" & sSource
 
-            'folder and file name
-            Dim StartupFolder As String = Left$(sSource, InStrRev(sSource, "\") - 1)
+                'folder and file name
+                Dim StartupFolder As String = Left$(sSource, InStrRev(sSource, "\") - 1)
 
-            Dim fileinfo As New IO.FileInfo(Application.StartupPath & "\" & sDisplayName)
+                Dim fileinfo As New IO.FileInfo(Application.StartupPath & "\" & sDisplayName)
 
-            SMStartups(lSMStartups).sFolder = StartupFolder
-            SMStartups(lSMStartups).sFileName = sSource.Replace(StartupFolder & "\", "")
+                SMStartups(lSMStartups).sFolder = StartupFolder
+                SMStartups(lSMStartups).sFileName = sSource.Replace(StartupFolder & "\", "")
 
-            ' The original file was moved out of the startup folder, so the icon and shortcut are
-            ' read from the backup copy in the application folder.
-            SMStartups(lSMStartups).startupIcon = System.Drawing.Icon.ExtractAssociatedIcon(Application.StartupPath & "\" & sDisplayName)
+                ' The original file was moved out of the startup folder, so the icon and shortcut are
+                ' read from the backup copy in the application folder.
+                SMStartups(lSMStartups).startupIcon = System.Drawing.Icon.ExtractAssociatedIcon(Application.StartupPath & "\" & sDisplayName)
 
-            ' The backup file has no extension, so the link test uses the original path stored
-            ' after the ';'.
-            If Right$(sSource, 4) = ".lnk" Then
-                SMStartups(lSMStartups).fIsLink = True
-                Dim Shortcut As New ShellShortcut(Application.StartupPath & "\" & sDisplayName)
-                SMStartups(lSMStartups).sLinkTarget = Shortcut.Path
+                ' The backup file has no extension, so the link test uses the original path stored
+                ' after the ';'.
+                If Right$(sSource, 4) = ".lnk" Then
+                    SMStartups(lSMStartups).fIsLink = True
+                    Dim Shortcut As New ShellShortcut(Application.StartupPath & "\" & sDisplayName)
+                    SMStartups(lSMStartups).sLinkTarget = Shortcut.Path
 
-                SMStartups(lSMStartups).startupIcon = System.Drawing.Icon.ExtractAssociatedIcon(Shortcut.Path)
-                Shortcut.Dispose()
-            Else
-                SMStartups(lSMStartups).fIsLink = False
-                SMStartups(lSMStartups).sLinkTarget = sSource
-            End If
+                    Try
+                        SMStartups(lSMStartups).startupIcon = System.Drawing.Icon.ExtractAssociatedIcon(Shortcut.Path)
+                    Catch
+                    End Try
+                    Shortcut.Dispose()
+                Else
+                    SMStartups(lSMStartups).fIsLink = False
+                    SMStartups(lSMStartups).sLinkTarget = sSource
+                End If
 
-            SMStartups(lSMStartups).sStatus = "Disabled"
+                SMStartups(lSMStartups).sStatus = "Disabled"
 
-        Loop
-        rStreamReader.Close()
+            Loop
+        End Using
     End Sub
 
     Public Sub LoadStartups(Optional ByVal sSelectName As String = "")
@@ -239,6 +246,8 @@ Module modStartupManager
                     ' enable, disable and remove routines choose the hive from this prefix.
                     .sKey = regKey.Name
                     .sStatus = "Enabled"
+                    ' The slot may still hold a disabled entry's line from the last load.
+                    .sBackup = ""
                     .sStartupName = sVal
                     .sValData = sValData
                     .sValName = sVal
@@ -254,6 +263,7 @@ Module modStartupManager
                 End With
             End If
         Next
+        regKey.Close()
     End Sub
 
     Public Sub LoadDisabledRegStartups()
@@ -320,6 +330,14 @@ Module modStartupManager
         Dim startupIcon As System.Drawing.Icon = Nothing
         Dim startupFileInfo As System.Diagnostics.FileVersionInfo
         Dim sRtf As String = Nothing, sLocation As String = Nothing, sDisplayName As String = Nothing, sStatus As String = Nothing
+
+        ' With no entries listed there is no row to show, and nothing for the buttons to act on.
+        If frmMain.gridStartupManager.CurrentRow Is Nothing Then
+            frmMain.btnDisable.Enabled = False
+            frmMain.btnEnable.Enabled = False
+            frmMain.btnRemove.Enabled = False
+            Exit Sub
+        End If
 
         If frmMain.gridStartupManager.CurrentRow.Cells(2).Value = "Registry" Then
             startupIcon = RegStartups(CInt(frmMain.gridStartupManager.CurrentRow.Cells(4).Value)).startupIcon
@@ -578,8 +596,9 @@ Module modStartupManager
         If MsgBox("Remove the '" & sStartupName & "' startup entry?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
             If frmMain.gridStartupManager.CurrentRow.Cells(2).Value = "Registry" Then
                 ' A disabled registry entry exists only as a line in the list, so removing it only
-                ' rewrites the list.
-                If frmMain.gridStartupManager.CurrentRow.Cells(3).Value = "Disabled" Then 'key items from disabled list
+                ' rewrites the list. Only disabled entries have that line, whatever their status
+                ' shows, since a disabled entry whose file is gone shows as missing.
+                If RegStartups(CInt(frmMain.gridStartupManager.CurrentRow.Cells(4).Value)).sBackup <> "" Then 'key items from disabled list
                     Dim lLines() As String
                     Dim sLine As String
                     lLines = IO.File.ReadAllLines(Application.StartupPath & "\regsmdisabled")

@@ -170,11 +170,11 @@ Public Class StartupTests
         Dim sFile As String = StartupFile("PcTestNote.txt", {1})
         WriteFile(Path.Combine(Application.StartupPath, "PcTestOld.1"), {1})
         AddLine(sSmList, "PcTestOld.1;" & sStartupFolder & "\PcTestOld.txt")
-        ' StartupNav reads the selected row, so the list is never left empty.
-        StartupFile("PcTestKeep.txt", {1})
+        ' A disabled value whose file is gone shows as missing, like the enabled one.
+        AddLine(sRegList, "HKEY_CURRENT_USER\" & RUN & ";PcTestOff;C:\Tools\off.exe")
         Dim frm As ProCleaner.frmMain = Manager()
 
-        For Each sName As String In {"PcTestUser", "PcTestNote", "PcTestOld"}
+        For Each sName As String In {"PcTestUser", "PcTestNote", "PcTestOld", "PcTestOff"}
             Pick(frm, sName)
             Answer("Yes")
             frm.btnRemove.PerformClick()
@@ -183,7 +183,29 @@ Public Class StartupTests
         Assert.Null(Registry.CurrentUser.OpenSubKey(RUN).GetValue("PcTestUser"))
         Assert.False(File.Exists(sFile))
         Assert.DoesNotContain(File.ReadAllLines(sSmList), Function(l) l.StartsWith("PcTestOld."))
-        Assert.Equal({"PcTestKeep|Start Menu|Enabled"}, Rows(frm))
+        Assert.DoesNotContain(File.ReadAllLines(sRegList), Function(l) l.Contains(";PcTestOff;"))
+        Assert.Empty(Rows(frm))
+    End Sub
+
+    <Fact>
+    Public Sub ShortcutsWhoseTargetIsGoneAreListed()
+        StartupFile("PcTestGone.lnk", Link("/PcTestGone/gone.exe"))
+        WriteFile(Path.Combine(Application.StartupPath, "PcTestOld.1"), Link("/PcTestGone/old.exe"))
+        AddLine(sSmList, "PcTestOld.1;" & sStartupFolder & "\PcTestOld.lnk")
+
+        Dim frm As ProCleaner.frmMain = Manager()
+
+        Assert.Equal({"PcTestGone|Start Menu|Enabled", "PcTestOld|Start Menu|Disabled"}, Rows(frm))
+    End Sub
+
+    <Fact>
+    Public Sub AnEmptyListLeavesNoButtonOn()
+        Dim frm As ProCleaner.frmMain = Manager()
+        frm.gridStartupManager.Rows.Clear()
+
+        ProCleaner.modStartupManager.StartupNav()
+
+        Assert.Equal({False, False, False}, Buttons(frm))
     End Sub
 
     <Fact>
