@@ -1,9 +1,9 @@
-# Stand-in for the Windows profile that the program takes for granted, sourced by the README's
-# start command: the TEMP and WINDIR folders, the Explorer keys RecentDocs and RunMRU in Mono's
-# registry, and, so that a fresh profile has something to show, one entry in an empty IE cache
-# (for stubs/wininet.c) and one file in an empty Startup folder (the one stubs/Environment.vb
-# answers). The TEMP, WINDIR and cache folders are its own, since Clean deletes what the scan
-# lists there.
+# Stand-in for the Windows profile, sourced by the README's start command: the TEMP and WINDIR
+# folders that the program takes for granted, the Explorer keys RecentDocs and RunMRU in Mono's
+# registry as Windows has them, and, so that a fresh profile has something to show, one entry
+# in an empty IE cache (for stubs/wininet.c) and one file in an empty Startup folder (the one
+# stubs/Environment.vb answers). The TEMP, WINDIR and cache folders are its own, since Clean
+# deletes what the scan lists there.
 root="${PROCLEANER_PROFILE:-$HOME/.procleaner-profile}"
 export TEMP="$root/Temp" WINDIR="$root/Windows" WININET_CACHE="$root/Cache"
 mkdir -p "$TEMP" "$WINDIR/Temp" "$WININET_CACHE"
