@@ -72,7 +72,7 @@ Module modPEHeader
         Dim PointerToRawData As UInt32
         Dim PointerToRelocations As UInt32
         Dim PointerToLineNumbers As UInt32
-        Dim NumberOfReloactions As UInt16
+        Dim NumberOfRelocations As UInt16
         Dim NumberOfLineNumbers As UInt16
         Dim Characteristics As UInt32
     End Structure
@@ -194,7 +194,7 @@ Module modPEHeader
                         .PointerToRawData = br.ReadUInt32
                         .PointerToRelocations = br.ReadUInt32
                         .PointerToLineNumbers = br.ReadUInt32
-                        .NumberOfReloactions = br.ReadUInt16
+                        .NumberOfRelocations = br.ReadUInt16
                         .NumberOfLineNumbers = br.ReadUInt16
                         .Characteristics = br.ReadUInt32
                     End With
