@@ -212,9 +212,4 @@ Module modIE
         ''' </summary>
         Public dwReserved As UInt32
     End Structure
-
-    Public Structure _FILETIME
-        Dim dwLowDateTime As Long
-        Dim dwHighDateTime As Long
-    End Structure
 End Module
