@@ -381,7 +381,7 @@ Module modStartupManager
         If sRtf = "" Then
             If IO.File.Exists(sStartupFile) Then 'grab more information on the file
                 startupFileInfo = System.Diagnostics.FileVersionInfo.GetVersionInfo(sStartupFile)
-                sRtf = My.Resources.rtfStarup.ToString
+                sRtf = My.Resources.rtfStartup.ToString
                 sRtf = sRtf.Replace("STARTUPTYPE", frmMain.gridStartupManager.CurrentRow.Cells(2).Value)
                 sRtf = sRtf.Replace("STARTUPLOCATION", sLocation.Replace("\", "\\"))
                 sRtf = sRtf.Replace("STARTUPDISPLAYNAME", sDisplayName)

@@ -19,9 +19,9 @@ Namespace My.Resources
         ''' <summary>
         ''' The RTF details of a startup entry whose file exists.
         ''' </summary>
-        Friend ReadOnly Property rtfStarup() As String
+        Friend ReadOnly Property rtfStartup() As String
             Get
-                Return ResourceManager.GetString("rtfStarup")
+                Return ResourceManager.GetString("rtfStartup")
             End Get
         End Property
 
