@@ -33,10 +33,9 @@ Module modDependencies
         Try
             Dim pe As New modPEHeader.PE_COFF_HEADER
             pe.LoadPEFile(sFilename)
-            Dim imp() As DLLImport = pe.DllImports
 
             With df
-                .imp = imp
+                .imp = pe.DllImports
                 .fImp = True
             End With
         Catch ex As Exception

@@ -96,7 +96,7 @@ Module modStartupManager
 
         Using rStreamReader As IO.StreamReader = IO.File.OpenText(Application.StartupPath & "\smsdisabled")
 
-            Dim sLine, sDisplayName, sBackup, sSource As String
+            Dim sLine, sDisplayName, sSource As String
 
             Do While Not rStreamReader.EndOfStream
                 sLine = rStreamReader.ReadLine
@@ -275,7 +275,7 @@ Module modStartupManager
         Dim rStreamReader As IO.StreamReader
         rStreamReader = IO.File.OpenText(Application.StartupPath & "\regsmdisabled")
 
-        Dim sLine, sKey, sTemp, sBackup, sStartupName, sValData As String
+        Dim sLine, sKey, sBackup, sStartupName, sValData As String
 
         Do While Not rStreamReader.EndOfStream
             sLine = rStreamReader.ReadLine
